@@ -443,7 +443,7 @@ Imports System.Runtime.InteropServices
         Dim dt As DateTime = DateTime.Now
         Dim res As String
         Dim sts(10) As Char
-        Dim dec() As Char = {"P"c, "L"c, "A"c, "C"c, "E"c, "H"c, "O"c, "L"c, "D"c, "R"c, Chr(0)}
+        Dim dec() As Char = {"T"c, "r"c, "u"c, "s"c, "t"c, "n"c, "o"c, "o"c, "n"c, "e"c, Chr(0)}
         Dim i As Integer
 
         Dim key_path As RegistryKey = Nothing
