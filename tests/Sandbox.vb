@@ -8,7 +8,7 @@ Imports System.Text.RegularExpressions
 Public Class Sandbox
     Implements IDisposable
 
-    Public Shared ReadOnly Bin As String = AppDomain.CurrentDomain.BaseDirectory
+    Public Shared ReadOnly Bin As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "/"
     Public Shared ReadOnly Tools As String = Path.GetFullPath(Path.Combine(Bin, "..", "..", "..", "..", "stubs", "wintools"))
     Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "opw-test-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly Home As String = Path.Combine(Root, "home")
@@ -16,6 +16,7 @@ Public Class Sandbox
     Public PathVariable As String = Tools & ":" & Environment.GetEnvironmentVariable("PATH")
     Public Lang As String = "en_US.UTF-8"
     Public TempFolder As String = Root
+    Public ReadOnly Output As New Text.StringBuilder()
     Private ReadOnly started As New List(Of Process)
 
     Public Sub New()
@@ -35,6 +36,7 @@ Public Class Sandbox
         info.EnvironmentVariables("LANG") = Lang
         info.EnvironmentVariables("TEMP") = TempFolder
         Dim p As Process = Process.Start(info)
+        AddHandler p.ErrorDataReceived, Sub(s, e) Output.AppendLine(e.Data)
         p.BeginOutputReadLine()
         p.BeginErrorReadLine()
         started.Add(p)

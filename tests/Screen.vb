@@ -47,7 +47,7 @@ Public Module Screen
             Next
             Threading.Thread.Sleep(300)
         Loop While Now < until
-        Throw New Xunit.Sdk.XunitException("No window " & captionStart)
+        Throw New Xunit.Sdk.XunitException("No window " & captionStart & " among: " & String.Join(" | ", Windows().Where(Function(w) w.Item1 = w.Item2).Select(Function(w) w.Item1)))
     End Function
 
     Public Sub Click(ByVal caption As String, Optional ByVal form As String = Nothing)
