@@ -101,10 +101,26 @@ Public Class Sandbox
         Return New String(d.ToString("MM-dd-yyyy").Select(Function(c, i) ChrW(AscW(c) Xor AscW("Trustnoone"(i)))).ToArray())
     End Function
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    ''' <summary>Starts the program, reads the message box it stops with, answers OK and returns the text.</summary>
+    Public Function Refusal(ByVal caption As String, ByVal ParamArray args() As String) As String
+        Dim p As Process = StartProgram(args)
+        Dim text As String = MessageText(caption)
+        Click("OK", caption)
+        Assert.Equal(1, ExitCode(p))
+        Return text
+    End Function
+
+    ''' <summary>Ends every program still running, so that its windows are gone.</summary>
+    Public Sub Quit()
         For Each p As Process In started
             If Not p.HasExited Then p.Kill()
+            p.WaitForExit()
         Next
+        Threading.Thread.Sleep(500)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Quit()
         Directory.Delete(Root, True)
     End Sub
 End Class

@@ -24,7 +24,7 @@ Public Module Screen
     Private Function Windows() As List(Of Tuple(Of String, String, Rectangle))
         Dim list As New List(Of Tuple(Of String, String, Rectangle))
         Dim top As String = ""
-        For Each m As Match In Regex.Matches(Command("xwininfo", "-root -tree"), "^( +)0x\w+ ""(.*)"": .* (\d+)x(\d+)[-+]\d+[-+]\d+ +\+(-?\d+)\+(-?\d+)$", RegexOptions.Multiline)
+        For Each m As Match In Regex.Matches(Command("xwininfo", "-root -tree"), "^( +)0x\w+ (?:""(.*)""|\(has no name\)): .* (\d+)x(\d+)[-+]\d+[-+]\d+ +\+(-?\d+)\+(-?\d+)$", RegexOptions.Multiline)
             If m.Groups(1).Length = 5 Then top = m.Groups(2).Value
             list.Add(Tuple.Create(top, m.Groups(2).Value, New Rectangle(CInt(m.Groups(5).Value), CInt(m.Groups(6).Value), CInt(m.Groups(3).Value), CInt(m.Groups(4).Value))))
         Next
@@ -62,9 +62,15 @@ Public Module Screen
 
     ''' <summary>Waits for the message box with this caption and returns its text, as Ctrl+C copies it.</summary>
     Public Function MessageText(ByVal caption As String) As String
-        WaitForm(caption)
-        Dim r As Rectangle = FindWindow(caption).Value
-        Command("xdotool", String.Format("mousemove {0} {1} sleep 0.3 click 1 sleep 0.3 key ctrl+c sleep 0.3", r.X + 10, r.Y + 8))
+        Dim button As Rectangle? = Nothing
+        Dim until As Date = Now.AddSeconds(30)
+        Do Until button.HasValue OrElse Now > until
+            Threading.Thread.Sleep(300)
+            button = If(FindWindow("OK", caption), FindWindow("Yes", caption))
+        Loop
+        Assert.True(button.HasValue, "No message box " & caption)
+        ' A click above the buttons gives the message box the keyboard.
+        Command("xdotool", String.Format("mousemove {0} {1} sleep 0.3 click 1 sleep 0.3 key ctrl+c sleep 0.3", button.Value.X + 2, button.Value.Y - 20))
         Dim parts() As String = Regex.Split(Command("xclip", "-o -selection clipboard"), "^-+\r?\n", RegexOptions.Multiline)
         Return parts(2).Replace(vbCr, "").Trim()
     End Function

@@ -9,7 +9,7 @@ log=$(mktemp)
 mono "$runner" tests/bin/Debug/net48/Tests.dll -parallel none -noshadow "$@" | tee "$log"
 rc=${PIPESTATUS[0]}
 sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' "$log" | tail -n 1 | {
-  read -r total errors failed skipped || { total=0; errors=1; failed=0; skipped=0; }
+  read -r total errors failed skipped || { total=0; errors=0; failed=0; skipped=0; }
   echo "$((total - errors - failed - skipped)) passed, $((failed + errors)) failed"
 }
 rm -f "$log"

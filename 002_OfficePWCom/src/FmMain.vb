@@ -46,7 +46,7 @@ Public Class FmMain
             TimeLimit2 = My.Resources.TimeLimit2
             TimeOver1 = My.Resources.TimeOver1
             TimeOver2 = My.Resources.TimeOver2
-            TimeOver3 = My.Resources.TimeOver2
+            TimeOver3 = My.Resources.TimeOver3
             Message = My.Resources.Message
             RTITLE = My.Resources.RTITLE
             Error1 = My.Resources.Error1
@@ -100,9 +100,9 @@ Public Class FmMain
                 If obj.check_lastdate() = 0 Then
                     cont = 1
                 Else
-                    ' A count of exactly 1 swaps in TimeLimit2B, so the title reads TimeLimit1 &
-                    ' "1" & TimeLimit2B.
-                    If tmp.ToString() = "1" Then
+                    ' In English a count of exactly 1 swaps in TimeLimit2B, so the title reads
+                    ' TimeLimit1 & "1" & TimeLimit2B.
+                    If tmp.ToString() = "1" And System.Globalization.CultureInfo.CurrentCulture.ToString() <> "ja-JP" Then
                         TimeLimit2 = My.Resources.Resource_en.TimeLimit2B
                     End If
                     Text = Text & TimeLimit1 & tmp.ToString & TimeLimit2

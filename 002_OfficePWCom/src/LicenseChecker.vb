@@ -191,7 +191,7 @@ Public Class LicenseChecker
             Return 1
         Else
             diffticks /= 10000000 '秒
-            diffticks /= (60 * 60 * 24) '日数に
+            diffticks \= (60 * 60 * 24) '日数に
             If diffticks < 14 Then
                 diffticks = 14 - diffticks
                 rday = diffticks
