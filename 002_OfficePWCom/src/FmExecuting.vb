@@ -373,6 +373,7 @@ Public Class FmExecuting
 				Return 1
 			ElseIf p.ExitCode = 0 Then
 				File.Delete(tempFilename)
+				My.Computer.FileSystem.WriteAllText(gLogFile, filename & " : " & mode.ToString & " : " & IsComplete & vbCrLf, True)
 			End If
 
 		Catch ex As Exception
