@@ -1,5 +1,3 @@
-Imports System.Text.RegularExpressions
-
 ''' <summary>
 ''' A folder of the test's own: HOME (My Documents, local application data), the registry
 ''' (MONO_REGISTRY_PATH) and the documents to work on. It runs the built programs in it under Mono,
@@ -34,6 +32,7 @@ Public Class Sandbox
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         info.EnvironmentVariables("PATH") = PathVariable
         info.EnvironmentVariables("LANG") = Lang
+        info.EnvironmentVariables("LC_ALL") = Lang
         info.EnvironmentVariables("TEMP") = TempFolder
         Dim p As Process = Process.Start(info)
         AddHandler p.ErrorDataReceived, Sub(s, e) Output.AppendLine(e.Data)

@@ -38,12 +38,12 @@ Public Module Screen
         Return Nothing
     End Function
 
-    ''' <summary>Waits for a window whose caption starts with the text and returns its whole caption.</summary>
-    Public Function WaitForm(ByVal captionStart As String, Optional ByVal seconds As Integer = 30) As String
-        Dim until As Date = Now.AddSeconds(seconds)
+    ''' <summary>Waits for a form whose caption starts (and ends) with the texts and returns its whole caption.</summary>
+    Public Function WaitForm(ByVal captionStart As String, Optional ByVal captionEnd As String = "") As String
+        Dim until As Date = Now.AddSeconds(30)
         Do
             For Each w In Windows()
-                If w.Item2.StartsWith(captionStart) AndAlso w.Item1 = w.Item2 Then Return w.Item2
+                If w.Item2.StartsWith(captionStart) AndAlso w.Item2.EndsWith(captionEnd) AndAlso w.Item1 = w.Item2 Then Return w.Item2
             Next
             Threading.Thread.Sleep(300)
         Loop While Now < until
@@ -51,7 +51,11 @@ Public Module Screen
     End Function
 
     Public Sub Click(ByVal caption As String, Optional ByVal form As String = Nothing)
-        Dim r As Rectangle? = FindWindow(caption, form)
+        Dim r As Rectangle? = Nothing
+        Dim until As Date = Now.AddSeconds(30)
+        Do Until (r.HasValue AndAlso IsShown(caption)) OrElse Now > until
+            r = FindWindow(caption, form)
+        Loop
         Assert.True(r.HasValue, "No window " & caption)
         Command("xdotool", String.Format("mousemove {0} {1} sleep 0.3 click 1 sleep 0.3", r.Value.X + r.Value.Width \ 2, r.Value.Y + r.Value.Height \ 2))
     End Sub
@@ -77,5 +81,14 @@ Public Module Screen
 
     Public Function IsShown(ByVal caption As String) As Boolean
         Return Command("xdotool", "search --onlyvisible --name ""^" & Regex.Escape(caption) & "$""").Trim() <> ""
+    End Function
+
+    ''' <summary>Waits until a window with this caption is on the screen.</summary>
+    Public Function WaitShown(ByVal caption As String) As Boolean
+        Dim until As Date = Now.AddSeconds(30)
+        Do Until IsShown(caption) OrElse Now > until
+            Threading.Thread.Sleep(300)
+        Loop
+        Return IsShown(caption)
     End Function
 End Module

@@ -33,7 +33,7 @@ Public Class SetupTests
             box.SetRegValue("LocalMachine", KEY, "Date", Sandbox.StoredDate(Today))
             Dim menu As String = box.RegValue("ClassesRoot", "word.document.12\shell\password of word document set\cancel...\command", "")
             box.Start(menu.Replace(" ""%1""", ""), box.Document("a.docx"))
-            Assert.EndsWith("(Trial: 14 days left)", WaitForm("Set/Remove password"))
+            WaitForm("Set/Remove password Ver.", " (Trial: 14 days left)")
         End Using
     End Sub
 

@@ -16,7 +16,7 @@ Public Class StartTests
             Dim doc As String = box.Document("a.docx")
             IO.File.WriteAllText(Path.Combine(box.Home, "OP.log"), "an earlier run")
             box.StartProgram(doc)
-            Assert.EndsWith(" (Trial: 14 days left)", WaitForm("Set/Remove password Ver."))
+            WaitForm("Set/Remove password Ver.", " (Trial: 14 days left)")
             Assert.Equal("", box.RegValue("LocalMachine", KEY, "FirstExecuted"))
             Assert.Equal(Sandbox.StoredDate(Today), box.RegValue("LocalMachine", KEY, "LastDate"))
             Assert.StartsWith(ChrW(&HFEFF) & "OfficePW Ver.", IO.File.ReadAllText(Path.Combine(box.Home, "OP.log")))
@@ -24,7 +24,7 @@ Public Class StartTests
 
             box.SetRegValue("LocalMachine", KEY, "Date", Sandbox.StoredDate(Today.AddDays(-13)))
             box.StartProgram(doc)
-            Assert.EndsWith(" (Trial: 1 day left)", WaitForm("Set/Remove password Ver."))
+            WaitForm("Set/Remove password Ver.", " (Trial: 1 day left)")
             box.Quit()
 
             Const OVER As String = "The trial period has ended. To go on using the software," & vbLf & "please purchase the full version."
@@ -50,18 +50,17 @@ Public Class StartTests
 
             Dim doc As String = box.Document("docs/sub/a.DOCX")
             box.StartProgram(Path.Combine(box.Docs, "docs"))
-            WaitForm("Set/Remove password")
-            Assert.True(IsShown("Folder:") AndAlso IsShown("docs") AndAlso IsShown("Include subfolders"))
+            Assert.True(WaitShown("docs"))
+            Assert.True(IsShown("Folder:") AndAlso IsShown("Include subfolders"))
             box.Quit()
 
             box.StartProgram(doc)
-            WaitForm("Set/Remove password")
-            Assert.True(IsShown("File:") AndAlso IsShown("a.DOCX") AndAlso Not IsShown("Include subfolders"))
+            Assert.True(WaitShown("a.DOCX"))
+            Assert.True(IsShown("File:") AndAlso Not IsShown("Include subfolders"))
             box.Quit()
 
             box.StartProgram(doc, other)
-            WaitForm("Set/Remove password")
-            Assert.True(IsShown("(Multiple files)"))
+            Assert.True(WaitShown("(Multiple files)"))
         End Using
     End Sub
 
@@ -74,7 +73,7 @@ Public Class StartTests
             Assert.Equal(0, box.Install())
             box.SetRegValue("LocalMachine", KEY, "Date", Sandbox.StoredDate(Today.AddDays(-13)))
             box.StartProgram(doc)
-            Assert.EndsWith(" (試用版 残り1日)", WaitForm("パスワード設定/解除 Ver."))
+            WaitForm("パスワード設定/解除 Ver.", " (試用版 残り1日)")
             Assert.True(FindWindow("パスワード:").HasValue AndAlso FindWindow("設定").HasValue)
         End Using
     End Sub
