@@ -67,15 +67,19 @@ Public Module Screen
     ''' <summary>Waits for the message box with this caption and returns its text, as Ctrl+C copies it.</summary>
     Public Function MessageText(ByVal caption As String) As String
         Dim button As Rectangle? = Nothing
+        Dim parts() As String = {}
         Dim until As Date = Now.AddSeconds(30)
-        Do Until button.HasValue OrElse Now > until
+        Do Until parts.Length >= 3 OrElse Now > until
             Threading.Thread.Sleep(300)
             button = If(FindWindow("OK", caption), FindWindow("Yes", caption))
+            ' A click above the buttons gives the message box the keyboard. A new box can still be
+            ' on its way to the middle of the screen, so it is found again until the copy works.
+            If button.HasValue Then
+                Command("xdotool", String.Format("mousemove {0} {1} sleep 0.3 click 1 sleep 0.3 key ctrl+c sleep 0.3", button.Value.X + 2, button.Value.Y - 20))
+                parts = Regex.Split(Command("xclip", "-o -selection clipboard"), "^-+\r?\n", RegexOptions.Multiline)
+            End If
         Loop
-        Assert.True(button.HasValue, "No message box " & caption)
-        ' A click above the buttons gives the message box the keyboard.
-        Command("xdotool", String.Format("mousemove {0} {1} sleep 0.3 click 1 sleep 0.3 key ctrl+c sleep 0.3", button.Value.X + 2, button.Value.Y - 20))
-        Dim parts() As String = Regex.Split(Command("xclip", "-o -selection clipboard"), "^-+\r?\n", RegexOptions.Multiline)
+        Assert.True(parts.Length >= 3, "No message box " & caption)
         Return parts(2).Replace(vbCr, "").Trim()
     End Function
 
