@@ -92,6 +92,16 @@ Public Class PasswordTests
             Assert.Equal("No Word, Excel, PowerPoint or PDF file was found." & vbLf & "To include the files in subfolders, check ""Include subfolders"".", MessageText("OfficePw"))
             Click("OK", "OfficePw")
             Assert.Equal(0, Sandbox.ExitCode(p))
+
+            ' The file is gone by the time Set is pressed: the run with subfolders finds none.
+            Dim gone As String = box.Document("gone/sub/c.docx")
+            p = box.StartProgram(Path.Combine(box.Docs, "gone"))
+            WaitForm(MAIN)
+            IO.File.Delete(gone)
+            SetPassword("secret", "secret", True)
+            Assert.Equal("No Word, Excel, PowerPoint or PDF file was found.", MessageText("OfficePw"))
+            Click("OK", "OfficePw")
+            Assert.Equal(0, Sandbox.ExitCode(p))
         End Using
     End Sub
 
@@ -133,6 +143,19 @@ Public Class PasswordTests
             WaitForm("Error log")
             Dim log As String = IO.File.ReadAllText(Path.Combine(box.Home, "OP.log"))
             Assert.All(pdfs, Sub(f) Assert.Contains(f & " : True : Error (PDFtk is not installed)", log))
+            Assert.All(pdfs, Sub(f) Assert.False(IsProtected(f)))
+            box.Quit()
+
+            ' pdftk is there but not the Java it runs on: it fails with 127, and each PDF stays as it was.
+            For Each link As String In {Path.Combine(Sandbox.Tools, "pdftk.exe"), "/usr/bin/pdftk", "/bin/sh", "/usr/bin/tr"}
+                Assert.Equal(0, Sandbox.Tool("ln", "-s", link, tools))
+            Next
+            box.StartProgram(box.Docs)
+            SetPassword("secret", "secret")
+            WaitForm("Error log")
+            log = IO.File.ReadAllText(Path.Combine(box.Home, "OP.log"))
+            Assert.All(pdfs, Sub(f) Assert.Contains(f & " : True : Error" & vbCrLf, log))
+            Assert.Equal(pdfs, Directory.GetFiles(box.Docs).OrderBy(Function(f) f))
             Assert.All(pdfs, Sub(f) Assert.False(IsProtected(f)))
         End Using
     End Sub

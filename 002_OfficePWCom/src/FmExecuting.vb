@@ -151,6 +151,10 @@ Public Class FmExecuting
 				file_check(CurrentDir(j))
 			Next
 		End If
+		If pFiles.Count = 0 Then
+			MessageBox.Show(Error3, RTITLE, MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+			System.Environment.Exit(0)
+		End If
 
 		pCount = 0
 		pPassword = gPassword
@@ -363,7 +367,7 @@ Public Class FmExecuting
 			p.Start()
 			p.WaitForExit()
 			'終了コードを確認
-			If p.ExitCode = 1 Then
+			If p.ExitCode <> 0 Then
 				File.Delete(filename)
 				File.Move(tempFilename, filename)
 				ToolStripStatusLblMessage.Text = IsError
@@ -534,6 +538,7 @@ Public Class FmExecuting
 		Catch
 			MessageBox.Show(FileNotFound)
 			Application.Exit()
+			Exit Sub
 		End Try
 		' The extension test ignores case, so ".DOCX" matches. Other extensions such as ".docm"
 		' are skipped.
@@ -548,22 +553,25 @@ Public Class FmExecuting
 		Else
 			'フォルダの場合
 			' フォルダ中のすべてのファイルを調べる
-			Dim files As String() = System.IO.Directory.GetFiles(startdir)
-			For Each file As String In files
-				'拡張子が対象の場合（ファイルの場合）
-				ext = System.IO.Path.GetExtension(file)
-				If String.Compare(ext, ".doc", True) = 0 Or String.Compare(ext, ".docx", True) = 0 Or String.Compare(ext, ".xls", True) = 0 Or _
-				   String.Compare(ext, ".xlsx", True) = 0 Or String.Compare(ext, ".ppt", True) = 0 Or String.Compare(ext, ".pptx", True) = 0 Or _
-				   String.Compare(ext, ".pdf", True) = 0 Then
-					pFiles.Add(file)
-				End If
-			Next file
+			Try
+				Dim files As String() = System.IO.Directory.GetFiles(startdir)
+				For Each file As String In files
+					'拡張子が対象の場合（ファイルの場合）
+					ext = System.IO.Path.GetExtension(file)
+					If String.Compare(ext, ".doc", True) = 0 Or String.Compare(ext, ".docx", True) = 0 Or String.Compare(ext, ".xls", True) = 0 Or _
+					   String.Compare(ext, ".xlsx", True) = 0 Or String.Compare(ext, ".ppt", True) = 0 Or String.Compare(ext, ".pptx", True) = 0 Or _
+					   String.Compare(ext, ".pdf", True) = 0 Then
+						pFiles.Add(file)
+					End If
+				Next file
 
-			'サブフォルダにも同じソース（このプロシージャ）を実行する
-			Dim subdirectories As String() = System.IO.Directory.GetDirectories(startdir)
-			For Each subdirectory As String In subdirectories
-				file_check(subdirectory)
-			Next subdirectory
+				'サブフォルダにも同じソース（このプロシージャ）を実行する
+				Dim subdirectories As String() = System.IO.Directory.GetDirectories(startdir)
+				For Each subdirectory As String In subdirectories
+					file_check(subdirectory)
+				Next subdirectory
+			Catch ex As UnauthorizedAccessException
+			End Try
 		End If
 	End Sub
 End Class
