@@ -153,7 +153,7 @@ Imports System.Runtime.InteropServices
     ''' <summary>
     ''' Finds the ProgID for ext, then creates shell\&lt;menukey&gt;\command under
     ''' HKCR\&lt;ProgID&gt; with com as its default value. Returns 1 when the extension, ProgID or
-    ''' shell key is missing, and 0 otherwise.
+    ''' shell key is missing or the menu or command key cannot be created, and 0 otherwise.
     ''' </summary>
     Public Function AddMenu(ByVal ext As String, ByVal key As String, ByVal menukey As String, ByVal com As String)
         Dim retryFlg As Boolean = False
@@ -259,6 +259,9 @@ Imports System.Runtime.InteropServices
                         retryFlg = True
                         System.Threading.Thread.Sleep(WAITTIME)
                     End Try
+                    If key_path Is Nothing Then
+                        Return 1
+                    End If
 
                     key_path.SetValue("", com)
 
@@ -328,6 +331,9 @@ Imports System.Runtime.InteropServices
                 retryFlg = True
                 System.Threading.Thread.Sleep(WAITTIME)
             End Try
+            If key_path Is Nothing Then
+                Return 1
+            End If
 
             key_path.SetValue("", com)
 
@@ -401,34 +407,34 @@ Imports System.Runtime.InteropServices
 
         startInfo.FileName = "cmd.exe"
         ' The script name in %TEMP% is fixed, and each echo overwrites it.
-        startInfo.Arguments = "/c echo HKEY_LOCAL_MACHINE\SOFTWARE\DorteDor\OfficePw [1 5 7 17] > %TEMP%\opw_regini.txt"
+        startInfo.Arguments = "/c echo HKEY_LOCAL_MACHINE\SOFTWARE\DorteDor\OfficePw [1 5 7 17] > ""%TEMP%\opw_regini.txt"""
         System.Diagnostics.Process.Start(startInfo).WaitForExit()
 
         'レジストリ更新実行
-        startInfo.Arguments = "/c regini %TEMP%\opw_regini.txt"
+        startInfo.Arguments = "/c regini ""%TEMP%\opw_regini.txt"""
         Dim proc As System.Diagnostics.Process = System.Diagnostics.Process.Start(startInfo)
         proc.WaitForExit()
         ' A nonzero regini exit code triggers the retry with the WOW6432Node path.
         If Not proc.ExitCode = 0 Then
             'WOW6432
-            startInfo.Arguments = "/c echo HKEY_LOCAL_MACHINE\SOFTWARE\WOW6432Node\DorteDor\OfficePw [1 5 7 17] > %TEMP%\opw_regini.txt"
+            startInfo.Arguments = "/c echo HKEY_LOCAL_MACHINE\SOFTWARE\WOW6432Node\DorteDor\OfficePw [1 5 7 17] > ""%TEMP%\opw_regini.txt"""
             System.Diagnostics.Process.Start(startInfo).WaitForExit()
 
             'レジストリ更新実行
-            startInfo.Arguments = "/c regini %TEMP%\opw_regini.txt"
+            startInfo.Arguments = "/c regini ""%TEMP%\opw_regini.txt"""
             Dim proc2 As System.Diagnostics.Process = System.Diagnostics.Process.Start(startInfo)
             proc2.WaitForExit()
             ' The script is deleted before throwing, so a failed install does not leave it behind.
             If Not proc2.ExitCode = 0 Then
                 '作成したファイルを削除
-                startInfo.Arguments = "/c del %TEMP%\opw_regini.txt"
+                startInfo.Arguments = "/c del ""%TEMP%\opw_regini.txt"""
                 System.Diagnostics.Process.Start(startInfo).WaitForExit()
                 Throw New System.Configuration.Install.InstallException("レジストリアクセス権限の設定に失敗しました。")
             End If
         End If
 
         '作成したファイルを削除
-        startInfo.Arguments = "/c del %TEMP%\opw_regini.txt"
+        startInfo.Arguments = "/c del ""%TEMP%\opw_regini.txt"""
         Dim proc3 As System.Diagnostics.Process = System.Diagnostics.Process.Start(startInfo)
         proc3.WaitForExit()
         proc3.Close()
