@@ -151,6 +151,7 @@ Public Class FmExecuting
 				file_check(CurrentDir(j))
 			Next
 		End If
+		' Shown without an owner: for a missing argument file_check's Application.Exit has closed this form.
 		If pFiles.Count = 0 Then
 			MessageBox.Show(Error3, RTITLE, MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
 			System.Environment.Exit(0)
@@ -553,25 +554,22 @@ Public Class FmExecuting
 		Else
 			'フォルダの場合
 			' フォルダ中のすべてのファイルを調べる
-			Try
-				Dim files As String() = System.IO.Directory.GetFiles(startdir)
-				For Each file As String In files
-					'拡張子が対象の場合（ファイルの場合）
-					ext = System.IO.Path.GetExtension(file)
-					If String.Compare(ext, ".doc", True) = 0 Or String.Compare(ext, ".docx", True) = 0 Or String.Compare(ext, ".xls", True) = 0 Or _
-					   String.Compare(ext, ".xlsx", True) = 0 Or String.Compare(ext, ".ppt", True) = 0 Or String.Compare(ext, ".pptx", True) = 0 Or _
-					   String.Compare(ext, ".pdf", True) = 0 Then
-						pFiles.Add(file)
-					End If
-				Next file
+			Dim files As String() = System.IO.Directory.GetFiles(startdir)
+			For Each file As String In files
+				'拡張子が対象の場合（ファイルの場合）
+				ext = System.IO.Path.GetExtension(file)
+				If String.Compare(ext, ".doc", True) = 0 Or String.Compare(ext, ".docx", True) = 0 Or String.Compare(ext, ".xls", True) = 0 Or _
+				   String.Compare(ext, ".xlsx", True) = 0 Or String.Compare(ext, ".ppt", True) = 0 Or String.Compare(ext, ".pptx", True) = 0 Or _
+				   String.Compare(ext, ".pdf", True) = 0 Then
+					pFiles.Add(file)
+				End If
+			Next file
 
-				'サブフォルダにも同じソース（このプロシージャ）を実行する
-				Dim subdirectories As String() = System.IO.Directory.GetDirectories(startdir)
-				For Each subdirectory As String In subdirectories
-					file_check(subdirectory)
-				Next subdirectory
-			Catch ex As UnauthorizedAccessException
-			End Try
+			'サブフォルダにも同じソース（このプロシージャ）を実行する
+			Dim subdirectories As String() = System.IO.Directory.GetDirectories(startdir)
+			For Each subdirectory As String In subdirectories
+				file_check(subdirectory)
+			Next subdirectory
 		End If
 	End Sub
 End Class

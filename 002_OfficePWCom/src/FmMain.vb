@@ -256,15 +256,12 @@ Public Class FmMain
         If (File.GetAttributes(startdir) And FileAttributes.Directory) <> FileAttributes.Directory Then
             CheckExt(System.IO.Path.GetExtension(startdir))
         Else
-            Try
-                For Each entry In Directory.GetFiles(startdir)
-                    CheckExt(System.IO.Path.GetExtension(entry))
-                Next
-                For Each entry In Directory.GetDirectories(startdir)
-                    file_check(entry)
-                Next
-            Catch ex As UnauthorizedAccessException
-            End Try
+            For Each entry In Directory.GetFiles(startdir)
+                CheckExt(System.IO.Path.GetExtension(entry))
+            Next
+            For Each entry In Directory.GetDirectories(startdir)
+                file_check(entry)
+            Next
         End If
     End Sub
 
