@@ -65,7 +65,7 @@ Public Class FmExecuting
 	'----------------------------------------------------------------------
 	' Form load
 	'----------------------------------------------------------------------
-	Private Sub FmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+	Private Sub FmExecuting_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		'----------------------------------------------------------------------
 		' for future language
 		'----------------------------------------------------------------------

@@ -32,7 +32,7 @@ Public Class FmMain
     ''' as ".docm" matches none of them.
     ''' </summary>
     Private pExt() As String = New String() {".doc", ".docx", ".xls", ".xlsx", ".ppt", ".pptx", ".pdf"}
-    Private Sub FmPasswd_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim obj As LicenseChecker = New LicenseChecker()
         Dim tmp As Integer
         Dim cont As Integer = 0
