@@ -344,11 +344,11 @@ Public Class FmExecuting
 			If File.Exists(filename) = False Then
 				Return 1
 			End If
-			Dim f2 As String = Path.GetFileName(filename)
+			Dim shortName As String = Path.GetFileName(filename)
 			' The original is moved aside so pdftk can write its output under the original name.
 			' Any earlier temp file is deleted first, because File.Move fails if the target
 			' exists.
-			Dim tempFilename As String = Path.GetDirectoryName(filename) & "\" & "_temp_OfficePW_" & f2
+			Dim tempFilename As String = Path.GetDirectoryName(filename) & "\" & "_temp_OfficePW_" & shortName
 			File.Delete(tempFilename)
 			File.Move(filename, tempFilename)
 
@@ -358,13 +358,13 @@ Public Class FmExecuting
 			p.StartInfo.CreateNoWindow = True
 
 			'引数で指定したアプリケーションを実行するためのコマンドを生成
-			Dim d2 = " input_pw " & QuoteArg(password)
-			Dim pw2 As String = ""
+			Dim inputPw = " input_pw " & QuoteArg(password)
+			Dim userPw As String = ""
 			If mode Then
-				pw2 = " user_pw " & QuoteArg(password)
+				userPw = " user_pw " & QuoteArg(password)
 			End If
 			' Order: input file, input_pw, output file, then user_pw.
-			p.StartInfo.Arguments = """" + tempFilename + """" + d2 + " output " + """" + filename + """" + pw2
+			p.StartInfo.Arguments = """" + tempFilename + """" + inputPw + " output " + """" + filename + """" + userPw
 			p.Start()
 			p.WaitForExit()
 			'終了コードを確認
@@ -407,7 +407,7 @@ Public Class FmExecuting
 	' Start Timer
 	'----------------------------------------------------------------------
 	Private Sub TimerFile_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerFile.Tick
-		Dim cmds As Integer = 0
+		Dim result As Integer = 0
 
 		'----------------------------------------------------------------------
 		' Confirm termination at end of processing
@@ -433,28 +433,28 @@ Public Class FmExecuting
 		'----------------------------------------------------------------------
 		If File.Exists(CStr(pFiles.Item(pCount))) Then
 			' And does not short-circuit, so CheckApp runs for each branch tested until one
-			' matches. A missing file or unregistered extension leaves cmds at 0.
+			' matches. A missing file or unregistered extension leaves result at 0.
 			If CheckApp(".doc") And IO.Path.GetExtension(CStr(pFiles.Item(pCount))).ToLower = ".doc" Then
-				cmds = Word(gMode, CStr(pFiles.Item(pCount)), pPassword)
+				result = Word(gMode, CStr(pFiles.Item(pCount)), pPassword)
 
 			ElseIf CheckApp(".docx") And IO.Path.GetExtension(CStr(pFiles.Item(pCount))).ToLower = ".docx" Then
-				cmds = Word(gMode, CStr(pFiles.Item(pCount)), pPassword)
+				result = Word(gMode, CStr(pFiles.Item(pCount)), pPassword)
 
 			ElseIf CheckApp(".xls") And IO.Path.GetExtension(CStr(pFiles.Item(pCount))).ToLower = ".xls" Then
-				cmds = Excel(gMode, CStr(pFiles.Item(pCount)), pPassword)
+				result = Excel(gMode, CStr(pFiles.Item(pCount)), pPassword)
 
 			ElseIf CheckApp(".xlsx") And IO.Path.GetExtension(CStr(pFiles.Item(pCount))).ToLower = ".xlsx" Then
-				cmds = Excel(gMode, CStr(pFiles.Item(pCount)), pPassword)
+				result = Excel(gMode, CStr(pFiles.Item(pCount)), pPassword)
 
 			ElseIf CheckApp(".ppt") And IO.Path.GetExtension(CStr(pFiles.Item(pCount))).ToLower = ".ppt" Then
-				cmds = PowerPoint(gMode, CStr(pFiles.Item(pCount)), pPassword)
+				result = PowerPoint(gMode, CStr(pFiles.Item(pCount)), pPassword)
 
 			ElseIf CheckApp(".pptx") And IO.Path.GetExtension(CStr(pFiles.Item(pCount))).ToLower = ".pptx" Then
-				cmds = PowerPoint(gMode, CStr(pFiles.Item(pCount)), pPassword)
+				result = PowerPoint(gMode, CStr(pFiles.Item(pCount)), pPassword)
 
 			ElseIf IO.Path.GetExtension(CStr(pFiles.Item(pCount))).ToLower = ".pdf" Then
 				If CheckApp(".pdf") Then
-					cmds = Pdf(gMode, CStr(pFiles.Item(pCount)), pPassword)
+					result = Pdf(gMode, CStr(pFiles.Item(pCount)), pPassword)
 				Else
 					My.Computer.FileSystem.WriteAllText(gLogFile, pFiles.Item(pCount) + " : " + gMode.ToString + NotInstalled_PDFtk + ")" + vbCrLf, True)
 					' The dialog is shown once per run, but each PDF still gets its own log line.
@@ -462,13 +462,13 @@ Public Class FmExecuting
 						MessageBox.Show(NotFoundPDFtk1 + vbCrLf + vbCrLf + NotFoundPDFtk2 + vbCrLf + PDFtkURL + vbCrLf, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
 						pdftkErrorFlag = True
 					End If
-					cmds = 1
+					result = 1
 				End If
 			End If
 		End If
 
 		' Results are 0 or 1, so pError becomes 1 once any file fails.
-		pError = pError Or cmds
+		pError = pError Or result
 		pCount += 1
 		If pCount > pFiles.Count - 1 Then
 			Me.Visible = False

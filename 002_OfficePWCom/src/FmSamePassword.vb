@@ -21,20 +21,20 @@ Public Class FmSamePassword
     End Sub
 
     Private Sub BtnSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSet.Click
-        Dim Pm1 As String
-        Dim Pm2 As String
+        Dim NotMatchPassword As String
+        Dim RTITLE As String
         If System.Globalization.CultureInfo.CurrentCulture.ToString() = "ja-JP" Then
-            Pm1 = My.Resources.NotMatchPassword
-            Pm2 = My.Resources.RTITLE
+            NotMatchPassword = My.Resources.NotMatchPassword
+            RTITLE = My.Resources.RTITLE
         Else
-            Pm1 = My.Resources.Resource_en.NotMatchPassword
-            Pm2 = My.Resources.Resource_en.RTITLE
+            NotMatchPassword = My.Resources.Resource_en.NotMatchPassword
+            RTITLE = My.Resources.Resource_en.RTITLE
         End If
 
         ' Both values are trimmed before comparing, so "abc " matches "abc". On a mismatch the
         ' dialog closes with pCancel True, and the user must press the button again.
         If TbPassword.Text.Trim <> pPassword1.Trim Then
-            MessageBox.Show(Me, Pm1, Pm2, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(Me, NotMatchPassword, RTITLE, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             pCancel = True
             Close()
             Return
