@@ -180,7 +180,6 @@ Public Class FmMain
         ' command(0) is the program's own path, and its extension never matches pExt. The first
         ' argument decides between folder mode and file mode.
         Dim command() As String = System.Environment.GetCommandLineArgs()
-        Dim cd As String = System.IO.Directory.GetCurrentDirectory()
 
         If command.Length < 2 Then
             MessageBox.Show(Me, Error1 + vbCrLf + Error2, RTITLE, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -207,7 +206,7 @@ Public Class FmMain
             LblDirName.Top = LblFileName.Top
             LblDirName.Left = LblFileName.Left
             CbSubFolder.Visible = True
-            LblTbFileName.Text = System.IO.Path.GetFileName(command(1).ToString())
+            LblTbFileName.Text = System.IO.Path.GetFileName(command(1))
         Else
             CbSubFolder.Enabled = False
             Dim i As Integer
@@ -225,7 +224,7 @@ Public Class FmMain
             ' is shown.
             If command.Length = 2 Then
                 If check_con = False Then
-                    MessageBox.Show(Me, Error4 + vbCrLf + command(1).ToString(), [Message], MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    MessageBox.Show(Me, Error4 + vbCrLf + command(1), [Message], MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Environment.Exit(1)
                 End If
                 LblTbFileName.Text = System.IO.Path.GetFileName(command(1))
