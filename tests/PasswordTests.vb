@@ -1,4 +1,4 @@
-''' <summary>J3 to J6: setting and removing passwords through the program's windows, on files made here.</summary>
+''' <summary>Setting and removing passwords through the program's windows, on files made here.</summary>
 Public Class PasswordTests
     Private Const MAIN As String = "Set/Remove password Ver."
 

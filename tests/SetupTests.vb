@@ -1,4 +1,4 @@
-''' <summary>J8 install and J9 uninstall, through CustumAction as the Windows Installer stand-in runs it.</summary>
+''' <summary>Install and uninstall, through CustumAction as the Windows Installer stand-in runs it.</summary>
 Public Class SetupTests
     Private Const KEY As String = "software\dortedor\officepw"
     Private ReadOnly Command As String = Sandbox.Bin & "OfficePWCom.exe ""%1"""

@@ -1,4 +1,4 @@
-''' <summary>J1 start gate, J2 target check and J7 language, run as the right-click menu starts the program.</summary>
+''' <summary>Start gate, target check and language, run as the right-click menu starts the program.</summary>
 Public Class StartTests
     Private Const KEY As String = "software\dortedor\officepw"
 
