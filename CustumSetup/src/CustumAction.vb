@@ -64,7 +64,7 @@ Imports System.Runtime.InteropServices
     Public Const KEY_SET_WOW As String = "Software\WOW6432Node\DorteDor\OfficePw"
 
     Private instMenuPath As New Hashtable
-    Private xmlDir As String = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\DorteDor\OfficePW\menudat.xml"
+    Private xmlPath As String = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\DorteDor\OfficePW\menudat.xml"
 
     Public Sub New()
     End Sub
@@ -118,10 +118,10 @@ Imports System.Runtime.InteropServices
 
         ' StreamWriter does not create folders, so the folder under the installing user's local
         ' application data must exist first.
-        If Not System.IO.Directory.Exists(IO.Path.GetDirectoryName(xmlDir)) Then System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(xmlDir))
+        If Not System.IO.Directory.Exists(IO.Path.GetDirectoryName(xmlPath)) Then System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(xmlPath))
         ' This file is the only record DeleteMenu reads. An entry that is not in it is not removed
         ' on uninstall.
-        XmlSerialize(xmlDir, instMenuPath)
+        XmlSerialize(xmlPath, instMenuPath)
 
         Environment.Exit(0)
 
@@ -351,11 +351,11 @@ Imports System.Runtime.InteropServices
     ''' </summary>
     Public Function DeleteMenu()
 
-        If Not System.IO.File.Exists(xmlDir) Then
+        If Not System.IO.File.Exists(xmlPath) Then
             Return 0
         End If
 
-        For Each d As DictionaryEntry In XmlDeserialize(xmlDir)
+        For Each d As DictionaryEntry In XmlDeserialize(xmlPath)
             Dim val As String = CType(d.Value, String)
 
             Try
@@ -375,7 +375,7 @@ Imports System.Runtime.InteropServices
 
         ' Reached only after every entry is processed. Any exception other than ArgumentException
         ' leaves the file in place.
-        System.IO.File.Delete(xmlDir)
+        System.IO.File.Delete(xmlPath)
 
         Return 0
     End Function
